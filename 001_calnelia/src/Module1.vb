@@ -11,7 +11,7 @@ Module Module1
             Console.WriteLine("Downloaded")
             Console.WriteLine("Updating successfull")
             Console.WriteLine("Running the software")
-            Process.Start(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) + "\DortaNex.exe")
+            Process.Start(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) + IO.Path.DirectorySeparatorChar + "DortaNex.exe")
         Catch exc As Exception
             Console.WriteLine(exc.Message)
             Console.WriteLine("Try later")
@@ -41,9 +41,9 @@ Module Module1
                 For Each s In st
                     If Not UCase(s) = "OK" And Not UCase(s).Trim() = "" Then
                         s1 = s.Split(";")
-                        chemin = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) + "\" + s1(1)
+                        chemin = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) + IO.Path.DirectorySeparatorChar + s1(1)
                         chemin = chemin.Replace("file:\", "").Trim()
-                        Dim dossier As String = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\", "").Trim()
+                        Dim dossier As String = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location).Replace("file:\", "").Trim()
                         If Not IsInsideFolder(chemin, dossier) Then
                             Throw New IO.IOException("Invalid file name " + s1(1))
                         End If

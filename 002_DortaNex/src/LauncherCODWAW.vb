@@ -16,7 +16,7 @@ Public Class LauncherCODWAW
             Launch.StartInfo.FileName = txtExec.Text
             ' The working directory is the executable's folder. A path without "\" throws
             ' here, and the launch is skipped.
-            Launch.StartInfo.WorkingDirectory = txtExec.Text.Substring(0, txtExec.Text.LastIndexOf("\"))
+            Launch.StartInfo.WorkingDirectory = txtExec.Text.Substring(0, txtExec.Text.LastIndexOf(IO.Path.DirectorySeparatorChar))
             Launch.StartInfo.Arguments = txtCmd.Text
             Launch.Start()
         Catch ex As Exception
@@ -45,7 +45,7 @@ Public Class LauncherCODWAW
         txtMods.Text = Name
         txtExecSP.Text = disque.getDirectory("[" & "HKEY_LOCAL_MACHINE\SOFTWARE\Activision\Call of Duty WAW" & ";" & "EXEStringS" & "]").ToString
         txtExecMP.Text = disque.getDirectory("[" & "HKEY_LOCAL_MACHINE\SOFTWARE\Activision\Call of Duty WAW" & ";" & "EXEStringM" & "]").ToString
-        txtFileMap.Text = disque.getDirectory(Path).ToString & "\mod.arena"
+        txtFileMap.Text = disque.getDirectory(Path).ToString & IO.Path.DirectorySeparatorChar & "mod.arena"
         txtModRep.Text = disque.getDirectory(Path).ToString
         ' Set before the last map is selected below, so that selection fires
         ' lstBox_SelectedIndexChanged and builds the first command. With no map file or no

@@ -42,7 +42,7 @@ Public Class TransfertProtocole
 
 
         myMods.filePath = Mods
-        Dim MyTab() As String = Split(myMods.filePath, "\")
+        Dim MyTab() As String = Split(myMods.filePath, Path.DirectorySeparatorChar)
         myMods.Name = MyTab(UBound(MyTab)).ToString
         myMods.CategorieIndex = Cat
         UploadProcess(1)
@@ -67,8 +67,8 @@ Public Class TransfertProtocole
                     RaiseEvent OnChange(Me, myMods)
                     Application.DoEvents()
                     xZipping.Zip(myMods.destFile & ".bak", myMods.filePath)
-                    My.Computer.FileSystem.RenameFile(Path.GetTempPath & "dortanex\" & myMods.destFile & ".bak", myMods.destFile)
-                    result = Path.GetTempPath & "dortanex\" & myMods.destFile
+                    My.Computer.FileSystem.RenameFile(Path.GetTempPath & "dortanex/" & myMods.destFile & ".bak", myMods.destFile)
+                    result = Path.GetTempPath & "dortanex/" & myMods.destFile
                     xFTPdownload = New WebClient
                     xFTPdownload.Headers.Add("User-Agent", "MODSCLIENT")
                     xFTPdownload.Credentials = New NetworkCredential("upload@modsupdate.example", "PASSWORD_PLACEHOLDER")
@@ -83,16 +83,16 @@ Public Class TransfertProtocole
                 End Try
             Case 2
 
-                Dim FileSize As Double = FileLen(Path.GetTempPath & "dortanex\" & myMods.destFile) / 1024 / 1024
+                Dim FileSize As Double = FileLen(Path.GetTempPath & "dortanex/" & myMods.destFile) / 1024 / 1024
                 Dim xFileSize As String = Format(FileSize, "#0.00").ToString
 
-                disque.FileDelete(Path.GetTempPath & "dortanex\" & myMods.destFile)
+                disque.FileDelete(Path.GetTempPath & "dortanex/" & myMods.destFile)
 
 
                 FTPurl = myMods.destPath
                 Dim httpResult As String
                 httpResult = client.DownloadString(myMods.destPath.Replace("ftp://", "http://").Replace("ftp.", "www.") & "mouve.php?file=" & myMods.destFile)
-                Dim tmpModsTable() As String = Split(myMods.filePath, "\")
+                Dim tmpModsTable() As String = Split(myMods.filePath, Path.DirectorySeparatorChar)
                 Dim xModsName As String = tmpModsTable(UBound(tmpModsTable)).ToString
 
                 client.Headers.Add("Content-Type", "application/x-www-form-urlencoded")

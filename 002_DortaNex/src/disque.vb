@@ -14,12 +14,12 @@ Module disque
     ''' which reads the folder back from Tag.
     ''' </summary>
     Public Function SaveFiles(ByVal path As String) As Boolean
-        frmEventReport.Add("Make a backup of " & path.Split("\").Last)
+        frmEventReport.Add("Make a backup of " & path.Split(IO.Path.DirectorySeparatorChar).Last)
         xBox.Tag = path
-        xBox.Title = "Make a backup of " & path.Split("\").Last
+        xBox.Title = "Make a backup of " & path.Split(IO.Path.DirectorySeparatorChar).Last
         ' Default name is the folder name plus the current date and time, with "/" and ":"
         ' replaced by "-" because Windows file names cannot contain them.
-        xBox.FileName = path.Split("\").Last & " " & Now.ToShortDateString.Replace("/", "-") & " " & Now.ToShortTimeString.Replace(":", "-") & ".zip"
+        xBox.FileName = path.Split(IO.Path.DirectorySeparatorChar).Last & " " & Now.ToShortDateString.Replace("/", "-") & " " & Now.ToShortTimeString.Replace(":", "-") & ".zip"
         xBox.Filter = "*.zip|*.zip"
         xBox.ShowDialog()
         Return True
@@ -99,10 +99,10 @@ Module disque
         frmEventReport.Add("Récupération de la liste des répertoires : " & xString)
         Try
             xString = getDirectory(xString)
-            t = New TreeNode(xString.Split("\").Last)
+            t = New TreeNode(xString.Split(IO.Path.DirectorySeparatorChar).Last)
             For Each xStr As String In Directory.GetDirectories(xString)
-                t.Nodes.Add(xStr.Split("\").Last, xStr.Split("\").Last)
-                t.Nodes.Find(xStr.Split("\").Last, True)(0).Tag = xStr
+                t.Nodes.Add(xStr.Split(IO.Path.DirectorySeparatorChar).Last, xStr.Split(IO.Path.DirectorySeparatorChar).Last)
+                t.Nodes.Find(xStr.Split(IO.Path.DirectorySeparatorChar).Last, True)(0).Tag = xStr
             Next
         Catch ex As Exception
             Dim xAdd As New DebugSend
@@ -271,10 +271,10 @@ Module disque
         frmEventReport.Add("Sauvegarde répertoire : " & xBox.FileName)
         Dim Fils As String = xBox.FileName
         Dim xZip As New zipping
-        xZip.Zip(Fils.Split("\").Last, xBox.Tag.ToString)
+        xZip.Zip(Fils.Split(IO.Path.DirectorySeparatorChar).Last, xBox.Tag.ToString)
         ' The archive is taken from the "dortanex/" folder under the temp path, named like the
         ' chosen file, and moved to the chosen location.
-        System.IO.File.Move(System.IO.Path.GetTempPath() & "dortanex/" & Fils.Split("\").Last, Fils)
+        System.IO.File.Move(System.IO.Path.GetTempPath() & "dortanex/" & Fils.Split(IO.Path.DirectorySeparatorChar).Last, Fils)
         Application.DoEvents()
         MsgBox("Backup finished.")
     End Sub
@@ -286,7 +286,7 @@ Module disque
         If r = MsgBoxResult.Yes Then
             Dim xZip As New zipping
             ' Unzips into the parent of the target folder: "C:\Game\Mods" gives "C:\Game\".
-            Dim destin As String = yBox.Tag.ToString.Replace(yBox.Tag.ToString.Split("\").Last, "")
+            Dim destin As String = yBox.Tag.ToString.Replace(yBox.Tag.ToString.Split(IO.Path.DirectorySeparatorChar).Last, "")
             xZip.Unzip(yBox.FileName, destin)
             MsgBox("Backup finished.")
         End If

@@ -53,7 +53,7 @@ Module mySite
                 Select Case MsgBox("Please, update DortaNex with the last version", MsgBoxStyle.YesNo, "UPDATE")
                     Case MsgBoxResult.Yes
                         Dim oPRoc As New Process
-                        oPRoc.StartInfo.FileName = Application.StartupPath & "\mk.exe"
+                        oPRoc.StartInfo.FileName = Application.StartupPath & IO.Path.DirectorySeparatorChar & "mk.exe"
                         oPRoc.StartInfo.Arguments = Application.ProductVersion
                         oPRoc.Start()
                         Update = True

@@ -6,9 +6,9 @@ Public Class zipping
     Public Function Zip(ByVal zipFilename As String, ByVal ExtractDir As String) As Boolean
         Dim zipper As New FastZip()
 
-        ' The leading backslash is kept, so "C:\Games\MyMod" gives "\MyMod" and the copy lands in
+        ' The leading separator is kept, so "C:\Games\MyMod" gives "\MyMod" and the copy lands in
         ' a subfolder of the staging folder.
-        Dim shortName As String = ExtractDir.Substring(ExtractDir.LastIndexOf("\"))
+        Dim shortName As String = ExtractDir.Substring(ExtractDir.LastIndexOf(Path.DirectorySeparatorChar))
 
         Directory.CreateDirectory(Path.GetTempPath() & "dortanex/mods" & shortName)
         CopyDir(ExtractDir, Path.GetTempPath() & "dortanex/mods" & shortName)
