@@ -29,4 +29,9 @@ Public Class frmEventReport
         SFD.ShowDialog()
 
     End Sub
+
+    Private Sub SFD_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SFD.FileOk
+        ' The report is written to the file chosen in the dialog.
+        System.IO.File.WriteAllText(SFD.FileName, RTFReport.Text)
+    End Sub
 End Class
