@@ -1,0 +1,96 @@
+Imports System.Reflection
+
+' Tests share the process's environment ({LocalApplicationData}, PATH) and the stand-in's state.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Module Helpers
+    ' Where stubs/portal.py keeps what the program sent (its default --state).
+    Public ReadOnly StubState As String = "/tmp/dortanex-stub"
+    Private dataHome As String
+
+    ''' <summary>
+    ''' Points {LocalApplicationData} at a scratch folder once, and returns the game folder in it
+    ''' that the stand-in's catalogue names.
+    ''' </summary>
+    Public Function GameFolder() As String
+        If dataHome Is Nothing Then
+            dataHome = NewFolder()
+            Environment.SetEnvironmentVariable("XDG_DATA_HOME", dataHome)
+        End If
+        Return Path.Combine(dataHome, "Activision", "CoDWaW")
+    End Function
+
+    Public Function NewFolder() As String
+        Dim f As String = Path.Combine(Path.GetTempPath(), "dortanex-tests", Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(f)
+        Return f
+    End Function
+
+    Public Function MakeFolder(ByVal folder As String, ByVal ParamArray files() As String) As String
+        Directory.CreateDirectory(folder)
+        For Each f As String In files
+            File.WriteAllText(Path.Combine(folder, f), "content of " & f)
+        Next
+        Return folder
+    End Function
+
+    ''' <summary>An executable shell script that records its folder and arguments in name.log.</summary>
+    Public Function Recorder(ByVal folder As String, ByVal name As String) As String
+        Dim exe As String = Path.Combine(folder, name)
+        File.WriteAllText(exe, "#!/bin/sh" & vbLf & "echo ""$(pwd) $*"" >> """ & exe & ".log""" & vbLf)
+        Process.Start("chmod", "+x """ & exe & """").WaitForExit()
+        Return exe
+    End Function
+
+    Public Function WaitForFile(ByVal file As String) As String
+        For i As Integer = 1 To 100
+            If IO.File.Exists(file) Then Return IO.File.ReadAllText(file)
+            Threading.Thread.Sleep(100)
+        Next
+        Return ""
+    End Function
+
+    ''' <summary>Raises a control's or component's event through its protected On... method.</summary>
+    Public Sub Raise(ByVal target As Object, ByVal onMethod As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(onMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, New Object() {e})
+    End Sub
+
+    ''' <summary>A Private WithEvents member of a module (compiled as a property).</summary>
+    Public Function ModuleMember(ByVal owner As Type, ByVal name As String) As Object
+        Return owner.GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+    End Function
+
+    Public Function Forms() As Global.DortaNex.My.MyProject.MyForms
+        Return Global.DortaNex.My.MyProject.Forms
+    End Function
+
+    ''' <summary>A new main window (the default instance), its tree's handle made as on screen.</summary>
+    Public Function MainWindow() As frmInt
+        Forms.frmInt = Nothing
+        Assert.NotEqual(IntPtr.Zero, Forms.frmInt.TV.Handle)
+        Return Forms.frmInt
+    End Function
+
+    ''' <summary>Answers the message boxes that action opens (Return picks OK or Yes).</summary>
+    Public Sub AnswerMessageBoxes(ByVal action As Action)
+        Dim finished As Boolean = False
+        Dim answer As New Threading.Thread(Sub()
+                                               Do Until finished
+                                                   Threading.Thread.Sleep(700)
+                                                   If Not finished Then Process.Start("xdotool", "key Return").WaitForExit()
+                                               Loop
+                                           End Sub)
+        answer.Start()
+        Try
+            action()
+        Finally
+            finished = True
+            answer.Join()
+        End Try
+    End Sub
+
+    Public Function StubRecords() As String
+        Dim f As String = Path.Combine(StubState, "state.json")
+        Return If(File.Exists(f), File.ReadAllText(f), "")
+    End Function
+End Module
