@@ -14,6 +14,20 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub TheWindowLoadsAndItsTrayMenuHidesShowsAndClosesIt()
+        Dim f As frmInt = MainWindow()
+        f.mnuVisible.PerformClick()
+        Assert.True(f.Visible)
+        Assert.Contains("*** OS Version :", Forms.frmEventReport.RTFReport.Text)
+        Assert.True(f.NIcon.Visible)
+        Assert.Equal(3, f.TV.Nodes.Count)
+        f.mnuHide.PerformClick()
+        Assert.False(f.Visible)
+        f.mnuClose.PerformClick()
+        Assert.True(f.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub AnErrorReachesTheEventReport()
         Assert.Equal("", disque.getDirectory("[HKEY_CURRENT_USER\Software\DortaNexTests]"))
         Assert.Contains("Erreur : regGet", Forms.frmEventReport.RTFReport.Text)
