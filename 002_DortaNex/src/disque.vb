@@ -30,8 +30,8 @@ Module disque
     ''' </summary>
     Public Function RestoreFiles(ByVal path As String) As Boolean
         yBox.Tag = path
-        frmEventReport.Add("Restore a backup of " & path.Split("\").Last)
-        yBox.Title = "Restore a backup of " & path.Split("\").Last
+        frmEventReport.Add("Restore a backup of " & path.Split(IO.Path.DirectorySeparatorChar).Last)
+        yBox.Title = "Restore a backup of " & path.Split(IO.Path.DirectorySeparatorChar).Last
         yBox.Filter = "*.zip|*.zip"
         yBox.ShowDialog()
         Return True
@@ -282,7 +282,7 @@ Module disque
     Private Sub yBox_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles yBox.FileOk
         Application.DoEvents()
         frmEventReport.Add("Restauration répertoire : " & yBox.FileName)
-        Dim r As MsgBoxResult = MsgBox("This will overwrite existing " & yBox.Tag.ToString.Split("\").Last & "." & vbCrLf & "Erase " & System.IO.Directory.GetLastWriteTime(yBox.Tag.ToString).ToShortDateString.Replace("/", "-") & " " & System.IO.Directory.GetLastWriteTime(yBox.Tag.ToString).ToShortTimeString.Replace(":", "-") & vbCrLf & "Write " & System.IO.Directory.GetLastWriteTime(yBox.FileName).ToShortDateString.Replace("/", "-") & " " & System.IO.Directory.GetLastWriteTime(yBox.FileName).ToShortTimeString.Replace(":", "-") & vbCrLf & vbCrLf & "Are you sure?", MsgBoxStyle.YesNo, "Backup")
+        Dim r As MsgBoxResult = MsgBox("This will overwrite existing " & yBox.Tag.ToString.Split(IO.Path.DirectorySeparatorChar).Last & "." & vbCrLf & "Erase " & System.IO.Directory.GetLastWriteTime(yBox.Tag.ToString).ToShortDateString.Replace("/", "-") & " " & System.IO.Directory.GetLastWriteTime(yBox.Tag.ToString).ToShortTimeString.Replace(":", "-") & vbCrLf & "Write " & System.IO.Directory.GetLastWriteTime(yBox.FileName).ToShortDateString.Replace("/", "-") & " " & System.IO.Directory.GetLastWriteTime(yBox.FileName).ToShortTimeString.Replace(":", "-") & vbCrLf & vbCrLf & "Are you sure?", MsgBoxStyle.YesNo, "Backup")
         If r = MsgBoxResult.Yes Then
             Dim xZip As New zipping
             ' Unzips into the parent of the target folder: "C:\Game\Mods" gives "C:\Game\".
