@@ -71,13 +71,13 @@ Module Helpers
         Return Forms.frmInt
     End Function
 
-    ''' <summary>Answers the message boxes that action opens: their OK or Yes button takes Return.</summary>
+    ''' <summary>Answers the message boxes that action opens by clicking their OK or Yes button.</summary>
     Public Sub AnswerMessageBoxes(ByVal action As Action)
         Dim finished As Boolean = False
         Dim answer As New Threading.Thread(Sub()
                                                Do Until finished
                                                    Threading.Thread.Sleep(700)
-                                                   If Not finished Then Process.Start("xdotool", "search --onlyvisible --name ^(OK|Yes)$ windowfocus --sync key Return").WaitForExit()
+                                                   If Not finished Then Process.Start("xdotool", "search --onlyvisible --name ^(OK|Yes)$ mousemove --window %1 10 10 click 1").WaitForExit()
                                                Loop
                                            End Sub)
         answer.Start()
