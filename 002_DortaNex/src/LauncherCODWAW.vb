@@ -14,7 +14,7 @@ Public Class LauncherCODWAW
             Dim Launch As New Process()
             frmEventReport.Add("Lanceur COD WAW : Lancement" & txtCmd.Text)
             Launch.StartInfo.FileName = txtExec.Text
-            ' The working directory is the executable's folder. A path without "\" throws
+            ' The working directory is the executable's folder. A path without a separator throws
             ' here, and the launch is skipped.
             Launch.StartInfo.WorkingDirectory = txtExec.Text.Substring(0, txtExec.Text.LastIndexOf(IO.Path.DirectorySeparatorChar))
             Launch.StartInfo.Arguments = txtCmd.Text
