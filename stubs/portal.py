@@ -126,7 +126,7 @@ class Handler(BaseHTTPRequestHandler):
             return self.answer("<html><body>ok</body></html>")
         if name == "ini.php":
             return self.answer("OK")
-        if path in ("/", "/index.php", "/category.php"):
+        if path in ("/", "/category.php"):
             text = ", ".join("%s=%s" % kv for kv in sorted(q.items()))
             return self.answer("<html><body><h1>%s%s</h1><p>%s</p></body></html>" % (escape(host), escape(path), escape(text)))
         if name == "getarbo.php":
@@ -204,17 +204,16 @@ def main():
     p.add_argument("--data", default=os.path.join(HERE, "data"))
     p.add_argument("--state", default="/tmp/dortanex-stub")
     p.add_argument("--latest", help="announce this version as the latest release")
-    p.add_argument("--host", default="127.0.0.1")
     args = p.parse_args()
     os.makedirs(os.path.join(args.state, "ftp", "validation"), exist_ok=True)
 
     authorizer = DummyAuthorizer()
     authorizer.add_user(FTP_USER, FTP_PASSWORD, os.path.join(args.state, "ftp"), perm="elradfmw")
     FTPHandler.authorizer = authorizer
-    ftp = FTPServer((args.host, 21), FTPHandler)
+    ftp = FTPServer(("127.0.0.1", 21), FTPHandler)
     threading.Thread(target=ftp.serve_forever, daemon=True).start()
-    print("stand-in serving http://%s:80/ and ftp://%s:21/ (state in %s)" % (args.host, args.host, args.state), flush=True)
-    ThreadingHTTPServer((args.host, 80), Handler).serve_forever()
+    print("stand-in serving http://127.0.0.1:80/ and ftp://127.0.0.1:21/ (state in %s)" % args.state, flush=True)
+    ThreadingHTTPServer(("127.0.0.1", 80), Handler).serve_forever()
 
 
 if __name__ == "__main__":
