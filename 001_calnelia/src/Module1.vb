@@ -6,7 +6,7 @@ Module Module1
         Try
             Console.WriteLine("Update on process")
 
-            DownloadFile(arg)
+            If Not DownloadFile(arg) Then Exit Sub
 
             Console.WriteLine("Downloaded")
             Console.WriteLine("Updating successfull")
@@ -55,7 +55,7 @@ Module Module1
                         Console.WriteLine("Installing " + s1(1))
                         IO.File.Delete(chemin)
 
-                        My.Computer.FileSystem.RenameFile(chemin + ".bak", s1(1))
+                        My.Computer.FileSystem.RenameFile(chemin + ".bak", IO.Path.GetFileName(chemin))
                         Console.WriteLine("Installed  " + s1(1))
                     End If
 
@@ -67,7 +67,7 @@ Module Module1
             Console.WriteLine("Try later")
             MsgBox("erreur")
         End Try
-        Return True
+        Return False
 
     End Function
 

@@ -1,3 +1,4 @@
+Imports System.Net.Sockets
 Imports System.Reflection
 
 ' Tests share the process's environment ({LocalApplicationData}, PATH) and the stand-in's state.
@@ -88,6 +89,32 @@ Module Helpers
             answer.Join()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A server on this machine, to be used as the proxy: it answers each request with the next of
+    ''' bodies, adds each request's first line to requests, and returns its address.
+    ''' </summary>
+    Public Function FakeServer(ByVal requests As List(Of String), ByVal ParamArray bodies() As String) As String
+        Dim server As New TcpListener(Net.IPAddress.Loopback, 0)
+        server.Start()
+        Dim answer As New Threading.Thread(Sub()
+                                               For Each body As String In bodies
+                                                   Using c As TcpClient = server.AcceptTcpClient(), s As NetworkStream = c.GetStream()
+                                                       Dim request(65535) As Byte
+                                                       Dim n As Integer = s.Read(request, 0, request.Length)
+                                                       SyncLock requests
+                                                           requests.Add(Text.Encoding.ASCII.GetString(request, 0, n).Split(vbCr)(0))
+                                                       End SyncLock
+                                                       Dim reply As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & body)
+                                                       s.Write(reply, 0, reply.Length)
+                                                   End Using
+                                               Next
+                                               server.Stop()
+                                           End Sub)
+        answer.IsBackground = True
+        answer.Start()
+        Return "http://127.0.0.1:" & CType(server.LocalEndpoint, Net.IPEndPoint).Port & "/"
+    End Function
 
     Public Function StubRecords() As String
         Dim f As String = Path.Combine(StubState, "state.json")

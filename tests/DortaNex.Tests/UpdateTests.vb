@@ -1,5 +1,3 @@
-Imports System.Net.Sockets
-
 ' Issue 7: DortaNex's version check and the mk updater (jobs 14 and 15).
 Public Class UpdateTests
     ''' <summary>Runs a copy of mk.exe in folder and returns what it printed.</summary>
@@ -37,24 +35,21 @@ Public Class UpdateTests
         Assert.Contains("Try later", RunMk(NewFolder(), ""))
 
         ' An update server that lists a file outside mk's folder.
-        Dim server As New TcpListener(Net.IPAddress.Loopback, 0)
-        server.Start()
-        Dim answer As New Threading.Thread(Sub()
-                                               Using c As TcpClient = server.AcceptTcpClient(), s As NetworkStream = c.GetStream()
-                                                   Dim request(4095) As Byte
-                                                   s.Read(request, 0, request.Length)
-                                                   Dim body As String = "OK" & vbLf & "http://www.updates.example/release/x.txt;../outside.txt"
-                                                   Dim reply As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & body)
-                                                   s.Write(reply, 0, reply.Length)
-                                               End Using
-                                           End Sub)
-        answer.Start()
+        Dim proxy As String = FakeServer(New List(Of String), "OK" & vbLf & "http://www.updates.example/release/x.txt;../outside.txt")
         Dim folder As String = NewFolder()
-        Dim output As String = RunMk(folder, "0.9.0", "http://127.0.0.1:" & CType(server.LocalEndpoint, Net.IPEndPoint).Port & "/")
-        server.Stop()
+        Dim output As String = RunMk(folder, "0.9.0", proxy)
         Assert.Contains("Invalid file name ../outside.txt", output)
         Assert.Contains("Try later", output)
         Assert.False(File.Exists(Path.Combine(folder, "..", "outside.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub MkReplacesAFileInASubfolder()
+        Dim folder As String = NewFolder()
+        MakeFolder(Path.Combine(folder, "maps"), "zi.arena")
+        Dim proxy As String = FakeServer(New List(Of String), "OK" & vbLf & "http://www.updates.example/release/zi.arena;maps/zi.arena", "new map")
+        Assert.Contains("Installed  maps/zi.arena", RunMk(folder, "0.9.0", proxy))
+        Assert.Equal("new map", File.ReadAllText(Path.Combine(folder, "maps", "zi.arena")))
     End Sub
 
     <Fact>
