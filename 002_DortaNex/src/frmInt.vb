@@ -13,13 +13,15 @@ Public Class frmInt
     Private wbIsHeaderSet As Boolean = False
     ''' <summary>
     ''' The selected node's name is saved before frm.Ini() rebuilds the tree, then used to reselect
-    ''' it. Find(...)(0) assumes the node is still in the rebuilt tree.
+    ''' it when it is still in the rebuilt tree.
     ''' </summary>
     Private Sub xTransfert_Complet(ByVal sender As Object, ByVal e As TransfertProtocole.myEvent) Handles xTransfert.Complet
-        frmEventReport.Add("Fin du transfert de " & TV.SelectedNode.Name)
-        Dim NodeSelectionner As String = TV.SelectedNode.Name
+        frmEventReport.Add("Fin du transfert de " & TSQueue.DropDownItems(0).Text)
+        Dim NodeSelectionner As String = If(TV.SelectedNode Is Nothing, "", TV.SelectedNode.Name)
         frm.Ini()
-        TV.SelectedNode = TV.Nodes.Find(NodeSelectionner, True)(0)
+        If NodeSelectionner <> "" AndAlso TV.Nodes.Find(NodeSelectionner, True).Count Then
+            TV.SelectedNode = TV.Nodes.Find(NodeSelectionner, True)(0)
+        End If
         ' The head of TSQueue is the item that just finished. It is removed and InProcess is
         ' cleared before runNext(), so runNext starts the next item.
         TSQueue.DropDownItems.Remove(TSQueue.DropDownItems(0))

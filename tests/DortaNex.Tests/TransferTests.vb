@@ -12,7 +12,7 @@ Public Class TransferTests
     Public Sub QueuedInstallsRunOneAfterTheOtherThenUninstallDeletesTheMod()
         Dim mods As String = Path.Combine(GameFolder(), "mods")
         If Directory.Exists(mods) Then Directory.Delete(mods, True)
-        Directory.CreateDirectory(mods)
+        MakeFolder(Path.Combine(mods, "my_map"), "mod.arena")
         Dim before As Integer = Downloads(11)
         ' As on screen, the transfer's events come back on the window's thread.
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
@@ -22,6 +22,10 @@ Public Class TransferTests
         frm.QueueAdd("DOWNLOAD", "mod11")
         frm.QueueAdd("DOWNLOAD", "mod12")
         Assert.Equal(2, f.TSQueue.DropDownItems.Count)
+        ' A local mod uninstalled while the queue runs is gone from the tree when a transfer ends.
+        f.TV.SelectedNode = f.TV.Nodes("obj1").Nodes("my_map")
+        f.UninstallToolStripMenuItem.PerformClick()
+        Assert.Empty(f.TV.Nodes.Find("my_map", True))
         Dim limit As Date = Now.AddSeconds(60)
         Do While f.TSQueue.DropDownItems.Count > 0 And Now < limit
             Application.DoEvents()
