@@ -168,7 +168,7 @@ Public Class TransfertProtocole
             Case 2
                 myMods.Operation = "Unzipping"
                 RaiseEvent OnChange(Me, myMods)
-                xZipping.Unzip(myMods.destFile, myMods.destPath)
+                If Not xZipping.Unzip(myMods.destFile, myMods.destPath) Then MsgBox("File not unzipped")
                 disque.FileDelete(myMods.destFile)
                 Dim client As New WebClient
                 client.Headers.Add("User-Agent", "MODSCLIENT")

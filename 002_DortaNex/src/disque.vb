@@ -287,8 +287,11 @@ Module disque
             Dim xZip As New zipping
             ' Unzips into the parent of the target folder: "C:\Game\Mods" gives "C:\Game\".
             Dim destin As String = yBox.Tag.ToString.Replace(yBox.Tag.ToString.Split(IO.Path.DirectorySeparatorChar).Last, "")
-            xZip.Unzip(yBox.FileName, destin)
-            MsgBox("Backup finished.")
+            If xZip.Unzip(yBox.FileName, destin) Then
+                MsgBox("Backup finished.")
+            Else
+                MsgBox("File not unzipped")
+            End If
         End If
     End Sub
 

@@ -24,97 +24,101 @@ Public Class zipping
     End Function
     Public Function Zip_Ancien(ByVal zipFilename As String, ByVal ExtractDir As String) As Boolean
         Dim strFiles As String() = Directory.GetFiles(ExtractDir)
-        Dim outputStream As ZipOutputStream = New ZipOutputStream(File.Create("c:\" & zipFilename))
+        Using outputStream As ZipOutputStream = New ZipOutputStream(File.Create("c:\" & zipFilename))
 
-        outputStream.SetLevel(0)
-        ' 0(store only) to 9 (means best compression)
+            outputStream.SetLevel(0)
+            ' 0(store only) to 9 (means best compression)
 
-        Dim buwwer As Byte() = New Byte(4096) {}
-        ' loop through all files
-        Dim nombrefichier As Integer = strFiles.Count
-        Dim ifichier As Integer = 0
-        For Each outfilename As String In strFiles
-            ' The fraction is reported before each file, so with 4 files the values are 0, 0.25,
-            ' 0.5, 0.75, then 1 after the loop.
+            Dim buwwer As Byte() = New Byte(4096) {}
+            ' loop through all files
+            Dim nombrefichier As Integer = strFiles.Count
+            Dim ifichier As Integer = 0
+            For Each outfilename As String In strFiles
+                ' The fraction is reported before each file, so with 4 files the values are 0, 0.25,
+                ' 0.5, 0.75, then 1 after the loop.
+                RaiseEvent OnChange(Me, CDbl(Format((ifichier / nombrefichier), "#0.00")))
+
+                Dim entry As ZipEntry = New ZipEntry(Path.GetFileName(outfilename))
+                entry.DateTime = DateTime.Now
+                outputStream.PutNextEntry(entry)
+
+                Using fs As FileStream = File.OpenRead(outfilename)
+
+                    Dim sourceBytes As Integer = 1
+                    While sourceBytes > 0
+                        ' DoEvents keeps the form responsive while a large file is copied.
+                        Application.DoEvents()
+
+                        sourceBytes = fs.Read(buwwer, 0, buwwer.Length)
+                        outputStream.Write(buwwer, 0, sourceBytes)
+                    End While
+                    ifichier += 1
+                End Using
+            Next
             RaiseEvent OnChange(Me, CDbl(Format((ifichier / nombrefichier), "#0.00")))
 
-            Dim entry As ZipEntry = New ZipEntry(outfilename)
-            entry.DateTime = DateTime.Now
-            outputStream.PutNextEntry(entry)
-
-            Dim fs As FileStream = File.OpenRead(outfilename)
-
-            Dim sourceBytes As Integer = 1
-            While sourceBytes > 0
-                ' DoEvents keeps the form responsive while a large file is copied.
-                Application.DoEvents()
-
-                sourceBytes = fs.Read(buwwer, 0, buwwer.Length)
-                outputStream.Write(buwwer, 0, sourceBytes)
-            End While
-            ifichier += 1
-            fs.Close()
-        Next
-        RaiseEvent OnChange(Me, CDbl(Format((ifichier / nombrefichier), "#0.00")))
-
-        outputStream.Finish()
-        outputStream.Close()
+            outputStream.Finish()
+        End Using
         Return True
     End Function
     Public Function Unzip(ByVal zipFilename As String, ByVal ExtractDir As String) As Boolean
         Dim boucle As Integer = 1
+        Dim complet As Boolean = True
         Dim UnZipFile As New ZipInputStream(New FileStream(zipFilename, FileMode.Open, FileAccess.Read))
         Dim ZipEntry As ZipEntry
         Dim UnZipFileStream As FileStream = Nothing
 
-        ZipEntry = UnZipFile.GetNextEntry()
+        Try
+            ZipEntry = UnZipFile.GetNextEntry()
 
-        System.IO.Directory.CreateDirectory(ExtractDir)
+            System.IO.Directory.CreateDirectory(ExtractDir)
 
-        Do While (Not ZipEntry Is Nothing)
+            Do While (Not ZipEntry Is Nothing)
 
-            Dim entryPath As String = GetEntryPath(ExtractDir, ZipEntry.Name)
-            If entryPath Is Nothing Then
-                ' entry resolves outside the extraction folder: not written
-            ElseIf ZipEntry.IsDirectory Then
-                System.IO.Directory.CreateDirectory(entryPath)
-            Else
-                Dim entryDir As String = System.IO.Path.GetDirectoryName(entryPath)
-                If System.IO.Directory.Exists(entryDir) = False Then
-                    System.IO.Directory.CreateDirectory(entryDir)
+                Dim entryPath As String = GetEntryPath(ExtractDir, ZipEntry.Name)
+                If entryPath Is Nothing Then
+                    ' entry resolves outside the extraction folder: not written
+                ElseIf ZipEntry.IsDirectory Then
+                    System.IO.Directory.CreateDirectory(entryPath)
+                Else
+                    Dim entryDir As String = System.IO.Path.GetDirectoryName(entryPath)
+                    If System.IO.Directory.Exists(entryDir) = False Then
+                        System.IO.Directory.CreateDirectory(entryDir)
+                    End If
+
+                    UnZipFileStream = New System.IO.FileStream(entryPath, _
+                                System.IO.FileMode.Create, System.IO.FileAccess.Write)
+
+                    ' VB array bounds are inclusive, so this holds 4097 bytes, but reads take at most
+                    ' 4096.
+                    Dim Buffer As Byte() = New Byte(4096) {}
+                    Dim BufferData As Integer = UnZipFile.Read(Buffer, 0, 4096)
+                    Do While (BufferData > 0)
+                        UnZipFileStream.Write(Buffer, 0, BufferData)
+                        BufferData = UnZipFile.Read(Buffer, 0, 4096)
+                    Loop
+                    UnZipFileStream.Close()
                 End If
-
-                UnZipFileStream = New System.IO.FileStream(entryPath, _
-                            System.IO.FileMode.Create, System.IO.FileAccess.Write)
-
-                ' VB array bounds are inclusive, so this holds 4097 bytes, but reads take at most
-                ' 4096.
-                Dim Buffer As Byte() = New Byte(4096) {}
-                Dim BufferData As Integer = UnZipFile.Read(Buffer, 0, 4096)
-                Do While (BufferData > 0)
-                    UnZipFileStream.Write(Buffer, 0, BufferData)
-                    BufferData = UnZipFile.Read(Buffer, 0, 4096)
-                Loop
+                ' A failure reading the next entry ends the loop and is reported, and Unzip returns
+                ' False.
+                Try
+                    ZipEntry = UnZipFile.GetNextEntry
+                Catch ex As Exception
+                    ZipEntry = Nothing
+                    complet = False
+                    Dim s As New DebugSend()
+                    s.addErreur("Unzip", ex)
+                End Try
+            Loop
+        Finally
+            If UnZipFile Is Nothing = False Then
+                UnZipFile.Close()
+            End If
+            If UnZipFileStream Is Nothing = False Then
                 UnZipFileStream.Close()
             End If
-            ' A failure reading the next entry ends the loop and is reported, yet Unzip still
-            ' returns True.
-            Try
-                ZipEntry = UnZipFile.GetNextEntry
-            Catch ex As Exception
-                ZipEntry = Nothing
-                Dim s As New DebugSend()
-                s.addErreur("Unzip", ex)
-            End Try
-        Loop
-
-        If UnZipFile Is Nothing = False Then
-            UnZipFile.Close()
-        End If
-        If UnZipFileStream Is Nothing = False Then
-            UnZipFileStream.Close()
-        End If
-        Return True
+        End Try
+        Return complet
     End Function
     Private Shared Function GetEntryPath(ByVal baseDir As String, ByVal entryName As String) As String
         Dim basePath As String = Path.GetFullPath(baseDir)

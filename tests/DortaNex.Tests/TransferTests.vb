@@ -77,7 +77,7 @@ Public Class TransferTests
     End Sub
 
     <Fact>
-    Public Sub UnzipWritesNoEntryOutsideItsFolder()
+    Public Sub UnzipWritesNoEntryOutsideItsFolderAndReportsADamagedArchive()
         Dim parent As String = NewFolder()
         Dim zip As String = Path.Combine(parent, "evil.zip")
         Using z As New ZipOutputStream(File.Create(zip))
@@ -90,5 +90,14 @@ Public Class TransferTests
         Assert.True(New zipping().Unzip(zip, dest))
         Assert.True(File.Exists(Path.Combine(dest, "mod", "inside.txt")))
         Assert.False(File.Exists(Path.Combine(parent, "outside.txt")))
+
+        ' An archive cut short in its second entry's header.
+        Dim second As Long
+        Using z As New ZipFile(zip)
+            second = z.GetEntry("mod/inside.txt").Offset
+        End Using
+        Dim cut As String = Path.Combine(parent, "cut.zip")
+        File.WriteAllBytes(cut, File.ReadAllBytes(zip).Take(CInt(second) + 10).ToArray())
+        Assert.False(New zipping().Unzip(cut, Path.Combine(parent, "cut")))
     End Sub
 End Class
