@@ -82,24 +82,29 @@ Public Class TransfertProtocole
                     RaiseEvent Complet(Me, myMods)
                 End Try
             Case 2
+                Try
+                    Dim FileSize As Double = FileLen(Path.GetTempPath & "dortanex/" & myMods.destFile) / 1024 / 1024
+                    Dim xFileSize As String = Format(FileSize, "#0.00").ToString
 
-                Dim FileSize As Double = FileLen(Path.GetTempPath & "dortanex/" & myMods.destFile) / 1024 / 1024
-                Dim xFileSize As String = Format(FileSize, "#0.00").ToString
-
-                disque.FileDelete(Path.GetTempPath & "dortanex/" & myMods.destFile)
+                    disque.FileDelete(Path.GetTempPath & "dortanex/" & myMods.destFile)
 
 
-                FTPurl = myMods.destPath
-                Dim httpResult As String
-                httpResult = client.DownloadString(myMods.destPath.Replace("ftp://", "http://").Replace("ftp.", "www.") & "mouve.php?file=" & myMods.destFile)
-                Dim tmpModsTable() As String = Split(myMods.filePath, Path.DirectorySeparatorChar)
-                Dim xModsName As String = tmpModsTable(UBound(tmpModsTable)).ToString
+                    FTPurl = myMods.destPath
+                    Dim httpResult As String
+                    httpResult = client.DownloadString(myMods.destPath.Replace("ftp://", "http://").Replace("ftp.", "www.") & "mouve.php?file=" & myMods.destFile)
+                    Dim tmpModsTable() As String = Split(myMods.filePath, Path.DirectorySeparatorChar)
+                    Dim xModsName As String = tmpModsTable(UBound(tmpModsTable)).ToString
 
-                client.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
-                Dim myPostdata As String = "no_html=1&modsname=" & xModsName & "&cat=" & myMods.CategorieIndex & "&filesize=" & xFileSize & "&filepath=" & myMods.destPath & "validation/" & myMods.destFile & "&folder=" & myMods.filePath & "\" & myMods.destFile
+                    client.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
+                    Dim myPostdata As String = "no_html=1&modsname=" & Uri.EscapeDataString(xModsName) & "&cat=" & Uri.EscapeDataString(myMods.CategorieIndex) & "&filesize=" & Uri.EscapeDataString(xFileSize) & "&filepath=" & Uri.EscapeDataString(myMods.destPath & "validation/" & myMods.destFile) & "&folder=" & Uri.EscapeDataString(myMods.filePath & "\" & myMods.destFile)
 
-                Dim mybin As Byte() = client.UploadData("http://userint.modportal.example/getModsRep.php", System.Text.Encoding.ASCII.GetBytes(myPostdata))
-                Dim sReturnString As String = System.Text.Encoding.ASCII.GetString(mybin)
+                    Dim mybin As Byte() = client.UploadData("http://userint.modportal.example/getModsRep.php", System.Text.Encoding.ASCII.GetBytes(myPostdata))
+                    Dim sReturnString As String = System.Text.Encoding.ASCII.GetString(mybin)
+                Catch E As Exception
+                    MsgBox("Scripting error, try again!")
+                    Dim xDebug As New DebugSend
+                    xDebug.addErreur("UploadProcess", E)
+                End Try
                 RaiseEvent Complet(Me, myMods)
 
         End Select
@@ -110,7 +115,13 @@ Public Class TransfertProtocole
     End Function
     Private Sub xFTPdownload_UploadFileCompleted(ByVal sender As Object, ByVal e As System.Net.UploadFileCompletedEventArgs) Handles xFTPdownload.UploadFileCompleted
 
-        UploadProcess(2)
+        If e.Error Is Nothing And Not e.Cancelled Then
+            UploadProcess(2)
+        Else
+            disque.FileDelete(Path.GetTempPath & "dortanex/" & myMods.destFile)
+            MsgBox("File not uploaded")
+            RaiseEvent Complet(Me, myMods)
+        End If
     End Sub
 
     Private Sub xFTPdownload_UploadProgressChanged(ByVal sender As Object, ByVal e As System.Net.UploadProgressChangedEventArgs) Handles xFTPdownload.UploadProgressChanged
@@ -194,7 +205,7 @@ Public Class TransfertProtocole
         End If
     End Sub
     Private Sub xFTPdownload_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs) Handles xFTPdownload.DownloadProgressChanged
-        myMods.Progress = Int((100 * e.BytesReceived) / e.TotalBytesToReceive)
+        If e.TotalBytesToReceive > 0 Then myMods.Progress = Int((100 * e.BytesReceived) / e.TotalBytesToReceive)
         myMods.FileSize = e.TotalBytesToReceive
         myMods.FileDone = e.BytesReceived
 

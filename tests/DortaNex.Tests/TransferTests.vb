@@ -65,6 +65,34 @@ Public Class TransferTests
     End Sub
 
     <Fact>
+    Public Sub AFailedUploadIsNeitherRegisteredNorLeftBehind()
+        Dim folder As String = MakeFolder(Path.Combine(NewFolder(), "my_upload"), "mod.arena")
+        ' The portal hands out an FTP folder on a host that can't be reached.
+        Dim requests As New List(Of String)
+        Dim proxy0 As Net.IWebProxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy(FakeServer(requests, "upload_failed;ftp://ftp.unreachable.example/", "OK", "OK"))
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim done As Boolean = False
+        Dim x As New TransfertProtocole
+        AddHandler x.Complet, Sub(s, e) done = True
+        Try
+            AnswerMessageBoxes(Sub()
+                                   x.UploadMods(folder, "1")
+                                   Dim limit As Date = Now.AddSeconds(30)
+                                   Do Until done Or Now > limit
+                                       Application.DoEvents()
+                                       Threading.Thread.Sleep(20)
+                                   Loop
+                               End Sub)
+        Finally
+            Net.WebRequest.DefaultWebProxy = proxy0
+        End Try
+        Assert.True(done)
+        Assert.Equal(1, requests.Count)
+        Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), "dortanex", "upload_failed.zip")))
+    End Sub
+
+    <Fact>
     Public Sub ZipKeepsTheFolderAsTopLevelAndUnzipBringsItBack()
         Dim folder As String = MakeFolder(Path.Combine(NewFolder(), "profile"), "a.cfg")
         MakeFolder(Path.Combine(folder, "sub"), "b.cfg")
