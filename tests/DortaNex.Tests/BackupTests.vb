@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 
-' Issue 5: backup, restore, Open Folder and the event report's Save (jobs 8, 10, 11, 12).
+' Backup, restore, Open Folder and the event report's Save.
 Public Class BackupTests
     <Fact>
     Public Sub BackupThenRestoreBringsBackADeletedFile()

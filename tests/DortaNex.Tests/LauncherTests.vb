@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 
-' Issue 6: the COD WAW launcher (job 9).
+' The COD WAW launcher.
 Public Class LauncherTests
     Private Const GameKey As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Activision\Call of Duty WAW"
 

@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 
-' Issue 2 (build and start) and issue 3 (the mod tree): jobs 1 to 4.
+' The start and the tray menu, the mod tree, node selection and the right-click menus.
 Public Class StartTests
     <Fact>
     Public Sub FormsAreMadeFromTheirResources()

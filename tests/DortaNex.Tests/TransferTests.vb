@@ -1,7 +1,7 @@
 Imports ICSharpCode.SharpZipLib.Zip
 Imports System.Text.RegularExpressions
 
-' Issue 4: install, uninstall and upload (jobs 5 to 7), and the zipping they rest on.
+' Install, uninstall and upload, and the zipping they rest on.
 Public Class TransferTests
     Private Function Downloads(ByVal idMods As Integer) As Integer
         Dim m As Match = Regex.Match(StubRecords(), """" & idMods & """: (\d+)")

@@ -1,4 +1,4 @@
-' Issue 7: DortaNex's version check and the mk updater (jobs 14 and 15).
+' DortaNex's version check and the mk updater.
 Public Class UpdateTests
     ''' <summary>Runs a copy of mk.exe in folder and returns what it printed.</summary>
     Private Function RunMk(ByVal folder As String, ByVal args As String, Optional ByVal proxy As String = Nothing) As String
