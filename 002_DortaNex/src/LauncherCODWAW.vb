@@ -5,7 +5,7 @@ Public Class LauncherCODWAW
     ''' Stays False until Ini has filled the path fields, so option and list handlers do not
     ''' build a command from empty fields while the form is being set up.
     ''' </summary>
-    Dim Ybool As Boolean = False
+    Dim Initialized As Boolean = False
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Dim Debug As DebugSend
@@ -50,7 +50,7 @@ Public Class LauncherCODWAW
         ' Set before the last map is selected below, so that selection fires
         ' lstBox_SelectedIndexChanged and builds the first command. With no map file or no
         ' maps, txtCmd stays empty until an option changes.
-        Ybool = True
+        Initialized = True
 
         If txtModRep.Text.Contains("mods") Then
             ' Keeps the path from the first "mods" onward, so "C:\Game\mods\abc" becomes
@@ -104,7 +104,7 @@ Public Class LauncherCODWAW
     End Function
 
     Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged
-        If Ybool = True Then
+        If Initialized = True Then
             StringWriter()
         End If
     End Sub
@@ -139,25 +139,25 @@ Public Class LauncherCODWAW
     End Function
 
     Private Sub RadioButton2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton2.CheckedChanged
-        If Ybool = True Then
+        If Initialized = True Then
             StringWriter()
         End If
     End Sub
 
     Private Sub RadioButton3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton3.CheckedChanged
-        If Ybool = True Then
+        If Initialized = True Then
             StringWriter()
         End If
     End Sub
 
     Private Sub chkSkip_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkSkip.CheckedChanged
-        If Ybool = True Then
+        If Initialized = True Then
             StringWriter()
         End If
     End Sub
 
     Private Sub lstBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstBox.SelectedIndexChanged
-        If Ybool = True Then
+        If Initialized = True Then
             StringWriter()
         End If
     End Sub

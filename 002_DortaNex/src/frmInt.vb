@@ -45,15 +45,14 @@ Public Class frmInt
     Public Function runNext() As Boolean 
         frmEventReport.Add("Run Next")
         If TSQueue.HasDropDownItems And Not InProcess Then 'Si on a un element dans la queue et qu'on est pas en train de travailler
-            Dim taille As String
+            Dim categorie As String
             Dim nod As TreeNode
                 Select Case TSQueue.DropDownItems(0).ToolTipText
                 Case "UPLOAD"
                         nod = TV.Nodes.Find(TSQueue.DropDownItems(0).Text, True)(0)
-                        ' The size argument is the root node's name minus "obj", e.g. "obj3" gives
-                        ' "3".
-                        taille = frm.getRootNodeItem(TV.Nodes.Find(TSQueue.DropDownItems(0).Text, True)(0)).Name.Replace("obj", "")
-                        xTransfert.UploadMods(TSQueue.DropDownItems(0).Tag.ToString, taille)
+                        ' The category is the root node's name minus "obj", e.g. "obj3" gives "3".
+                        categorie = frm.getRootNodeItem(TV.Nodes.Find(TSQueue.DropDownItems(0).Text, True)(0)).Name.Replace("obj", "")
+                        xTransfert.UploadMods(TSQueue.DropDownItems(0).Tag.ToString, categorie)
                 Case "DOWNLOAD"
                         ' The Tag minus "mod" must parse as an integer, e.g. "mod12" gives 12.
                         ' Otherwise CInt throws.

@@ -3,15 +3,15 @@ Imports System.IO
 Public Class zipping
     Public Delegate Sub OnChangeStatut(ByVal sender As Object, ByVal e As Double)
     Public Event OnChange As OnChangeStatut
-    Public Function Zip(ByVal zipFilename As String, ByVal ExtractDir As String) As Boolean
+    Public Function Zip(ByVal zipFilename As String, ByVal SourceDir As String) As Boolean
         Dim zipper As New FastZip()
 
         ' The leading separator is kept, so "C:\Games\MyMod" gives "\MyMod" and the copy lands in
         ' a subfolder of the staging folder.
-        Dim shortName As String = ExtractDir.Substring(ExtractDir.LastIndexOf(Path.DirectorySeparatorChar))
+        Dim shortName As String = SourceDir.Substring(SourceDir.LastIndexOf(Path.DirectorySeparatorChar))
 
         Directory.CreateDirectory(Path.GetTempPath() & "dortanex/mods" & shortName)
-        CopyDir(ExtractDir, Path.GetTempPath() & "dortanex/mods" & shortName)
+        CopyDir(SourceDir, Path.GetTempPath() & "dortanex/mods" & shortName)
         zipper.CreateEmptyDirectories = True
         ' Zipping the whole staging folder makes the mod folder name the top level inside the
         ' archive.
@@ -22,14 +22,14 @@ Public Class zipping
         Return True
 
     End Function
-    Public Function Zip_Ancien(ByVal zipFilename As String, ByVal ExtractDir As String) As Boolean
-        Dim strFiles As String() = Directory.GetFiles(ExtractDir)
+    Public Function Zip_Ancien(ByVal zipFilename As String, ByVal SourceDir As String) As Boolean
+        Dim strFiles As String() = Directory.GetFiles(SourceDir)
         Using outputStream As ZipOutputStream = New ZipOutputStream(File.Create("c:\" & zipFilename))
 
             outputStream.SetLevel(0)
             ' 0(store only) to 9 (means best compression)
 
-            Dim buwwer As Byte() = New Byte(4096) {}
+            Dim buffer As Byte() = New Byte(4096) {}
             ' loop through all files
             Dim nombrefichier As Integer = strFiles.Count
             Dim ifichier As Integer = 0
@@ -49,8 +49,8 @@ Public Class zipping
                         ' DoEvents keeps the form responsive while a large file is copied.
                         Application.DoEvents()
 
-                        sourceBytes = fs.Read(buwwer, 0, buwwer.Length)
-                        outputStream.Write(buwwer, 0, sourceBytes)
+                        sourceBytes = fs.Read(buffer, 0, buffer.Length)
+                        outputStream.Write(buffer, 0, sourceBytes)
                     End While
                     ifichier += 1
                 End Using
