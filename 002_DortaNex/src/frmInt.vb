@@ -40,7 +40,7 @@ Public Class frmInt
     Public InProcess As Boolean = False
     ''' <summary>
     ''' TSQueue's drop-down items are the queue, and item 0 is the one being worked on. ToolTipText
-    ''' holds the operation, Text the node name and Tag the node name. Returns True on every path.
+    ''' holds the operation; Text and Tag are as frm.QueueAdd sets them. Returns True on every path.
     ''' </summary>
     Public Function runNext() As Boolean 
         frmEventReport.Add("Run Next")
