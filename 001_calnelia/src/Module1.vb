@@ -36,7 +36,6 @@ Module Module1
             Dim s As String
             Dim s1() As String
             Dim chemin As String
-            Dim b As Boolean
             If UCase(st(0)) = "OK" Then
                 For Each s In st
                     If Not UCase(s) = "OK" And Not UCase(s).Trim() = "" Then
@@ -48,7 +47,7 @@ Module Module1
                             Throw New IO.IOException("Invalid file name " + s1(1))
                         End If
                         Console.WriteLine("Downloading " + s1(1))
-                        b = ProcessFermeture(IO.Path.GetFileNameWithoutExtension(s1(1)))
+                        ProcessFermeture(IO.Path.GetFileNameWithoutExtension(s1(1)))
                         xClient.DownloadFile(s1(0), chemin + ".bak")
                         Console.WriteLine("Downloaded " + s1(1))
 

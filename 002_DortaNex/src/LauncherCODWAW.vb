@@ -43,10 +43,10 @@ Public Class LauncherCODWAW
         frmEventReport.Add("Lanceur COD WAW : Initialisation")
         lstBox.Items.Clear()
         txtMods.Text = Name
-        txtExecSP.Text = disque.getDirectory("[" & "HKEY_LOCAL_MACHINE\SOFTWARE\Activision\Call of Duty WAW" & ";" & "EXEStringS" & "]").ToString
-        txtExecMP.Text = disque.getDirectory("[" & "HKEY_LOCAL_MACHINE\SOFTWARE\Activision\Call of Duty WAW" & ";" & "EXEStringM" & "]").ToString
-        txtFileMap.Text = disque.getDirectory(Path).ToString & IO.Path.DirectorySeparatorChar & "mod.arena"
-        txtModRep.Text = disque.getDirectory(Path).ToString
+        txtExecSP.Text = disque.getDirectory("[" & "HKEY_LOCAL_MACHINE\SOFTWARE\Activision\Call of Duty WAW" & ";" & "EXEStringS" & "]")
+        txtExecMP.Text = disque.getDirectory("[" & "HKEY_LOCAL_MACHINE\SOFTWARE\Activision\Call of Duty WAW" & ";" & "EXEStringM" & "]")
+        txtFileMap.Text = disque.getDirectory(Path) & IO.Path.DirectorySeparatorChar & "mod.arena"
+        txtModRep.Text = disque.getDirectory(Path)
         ' Set before the last map is selected below, so that selection fires
         ' lstBox_SelectedIndexChanged and builds the first command. With no map file or no
         ' maps, txtCmd stays empty until an option changes.

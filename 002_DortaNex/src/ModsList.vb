@@ -5,20 +5,14 @@ Public Class ModsList
     End Sub
     Public Function getModsListAll() As TreeNode
 
-        Dim tn As New TreeNode
-        tn = getListModsAll()
-
-        getModsListAll = tn
+        getModsListAll = getListModsAll()
 
     End Function
     Private Function xgetXML() As String
         Dim client As New System.Net.WebClient()
         client.Headers.Add("User-Agent", "MODSCLIENT")
 
-        Dim result As String = ""
-        result = client.DownloadString("http://userint.modportal.example/getarbo.php?no_html=1")
-
-        xgetXML = result
+        xgetXML = client.DownloadString("http://userint.modportal.example/getarbo.php?no_html=1")
 
     End Function
     Dim xCroisement As ArrayList
@@ -71,7 +65,7 @@ Public Class ModsList
     Private Function XMLtoTV(ByVal Obj As System.Xml.XmlElement) As TreeNode
         Dim objChild As XmlElement
         Dim tVObj As TreeNode
-        tVObj = New TreeNode(disque.getDirectory(Obj.GetAttribute("name")).ToString)
+        tVObj = New TreeNode(disque.getDirectory(Obj.GetAttribute("name")))
         tVObj.Name = Obj.Name & Obj.GetAttribute("id")
 
         If Obj.GetAttribute("link") <> "" And Not Obj.GetAttribute("link").ToLower.StartsWith("croisement") Then

@@ -43,7 +43,7 @@ Public Class TransfertProtocole
 
         myMods.filePath = Mods
         Dim MyTab() As String = Split(myMods.filePath, Path.DirectorySeparatorChar)
-        myMods.Name = MyTab(UBound(MyTab)).ToString
+        myMods.Name = MyTab(UBound(MyTab))
         myMods.CategorieIndex = Cat
         UploadProcess(1)
         Return True
@@ -54,7 +54,6 @@ Public Class TransfertProtocole
         Dim client As New System.Net.WebClient()
         client.Headers.Add("User-Agent", "MODSCLIENT")
         Dim result As String = ""
-        Dim FTPurl As String
         Select Case xStep
 
             Case 1
@@ -84,22 +83,19 @@ Public Class TransfertProtocole
             Case 2
                 Try
                     Dim FileSize As Double = FileLen(Path.GetTempPath & "dortanex/" & myMods.destFile) / 1024 / 1024
-                    Dim xFileSize As String = Format(FileSize, "#0.00").ToString
+                    Dim xFileSize As String = Format(FileSize, "#0.00")
 
                     disque.FileDelete(Path.GetTempPath & "dortanex/" & myMods.destFile)
 
 
-                    FTPurl = myMods.destPath
-                    Dim httpResult As String
-                    httpResult = client.DownloadString(myMods.destPath.Replace("ftp://", "http://").Replace("ftp.", "www.") & "mouve.php?file=" & myMods.destFile)
+                    client.DownloadString(myMods.destPath.Replace("ftp://", "http://").Replace("ftp.", "www.") & "mouve.php?file=" & myMods.destFile)
                     Dim tmpModsTable() As String = Split(myMods.filePath, Path.DirectorySeparatorChar)
-                    Dim xModsName As String = tmpModsTable(UBound(tmpModsTable)).ToString
+                    Dim xModsName As String = tmpModsTable(UBound(tmpModsTable))
 
                     client.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
                     Dim myPostdata As String = "no_html=1&modsname=" & Uri.EscapeDataString(xModsName) & "&cat=" & Uri.EscapeDataString(myMods.CategorieIndex) & "&filesize=" & Uri.EscapeDataString(xFileSize) & "&filepath=" & Uri.EscapeDataString(myMods.destPath & "validation/" & myMods.destFile) & "&folder=" & Uri.EscapeDataString(myMods.filePath & "\" & myMods.destFile)
 
-                    Dim mybin As Byte() = client.UploadData("http://userint.modportal.example/getModsRep.php", System.Text.Encoding.ASCII.GetBytes(myPostdata))
-                    Dim sReturnString As String = System.Text.Encoding.ASCII.GetString(mybin)
+                    client.UploadData("http://userint.modportal.example/getModsRep.php", System.Text.Encoding.ASCII.GetBytes(myPostdata))
                 Catch E As Exception
                     MsgBox("Scripting error, try again!")
                     Dim xDebug As New DebugSend
@@ -184,7 +180,7 @@ Public Class TransfertProtocole
                 Dim client As New WebClient
                 client.Headers.Add("User-Agent", "MODSCLIENT")
 
-                Dim httpResult As String = client.DownloadString("http://userint.modportal.example/getMods.php?no_html=1&op=dwnled&idmods=" & myMods.idMods)
+                client.DownloadString("http://userint.modportal.example/getMods.php?no_html=1&op=dwnled&idmods=" & myMods.idMods)
 
 
                 RaiseEvent Complet(Me, myMods)
@@ -210,12 +206,10 @@ Public Class TransfertProtocole
         myMods.FileDone = e.BytesReceived
 
         Dim Speed As Integer
-        Dim KBReceived As Long
         Dim TickNow As Integer = Environment.TickCount And Integer.MaxValue
 
         If TickNow > xSpeed.LastTime + 500 Then
             Speed = FormatNumber((e.BytesReceived - xSpeed.LastReceived) / 1024 / ((TickNow - xSpeed.LastTime) / 1000), 0)
-            KBReceived = (e.BytesReceived - xSpeed.LastReceived) / 1024
             myMods.Speed = FormatNumber((e.BytesReceived - xSpeed.LastReceived) / (1024 * ((TickNow - xSpeed.LastTime) / 1000)), 1)
             xSpeed.LastReceived = e.BytesReceived
             xSpeed.LastTime = TickNow

@@ -215,7 +215,7 @@ Module disque
             Dim tArr As String() = Lo.Split(";")
             ' A missing value gives the default "". A missing key makes GetValue return Nothing,
             ' so ToString throws and the result is "".
-            Dim Lk As String = My.Computer.Registry.GetValue(tArr(0).ToString, tArr(1).ToString, "").ToString & Key.Substring(i2, Len(Key) - i2)
+            Dim Lk As String = My.Computer.Registry.GetValue(tArr(0), tArr(1), "").ToString & Key.Substring(i2, Len(Key) - i2)
             tmp = Key.Substring(0, i1 - 1) & Lk
         Catch ex As Exception
             Dim xAdd As New DebugSend

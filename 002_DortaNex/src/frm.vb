@@ -42,7 +42,7 @@ Module frm
             Try
                 ' Only success matters here; any failure disables the page and returns False.
                 ' Failure of the test in the Else branch still returns True.
-                Dim htmlCode As Byte() = client.DownloadData("http://portal.example/ini.php")
+                client.DownloadData("http://portal.example/ini.php")
             Catch ex As Exception
                 Dim xEx As New DebugSend
                 xEx.addErreur("ServerTest", ex)
@@ -96,7 +96,7 @@ Module frm
         Try
             ' Any failure, including an HTTP error status or an unreachable host, counts as
             ' unreachable.
-            Dim htmlCode As Byte() = client.DownloadData("http://portal.example/test.html")
+            client.DownloadData("http://portal.example/test.html")
         Catch ex As Exception
             Dim xEx As New DebugSend
             xEx.addErreur("ServerTest", ex)

@@ -4,7 +4,6 @@ Public Class frmEventReport
 
     End Sub
     Public Function getSystemInfo()
-        Dim webClient As New System.Net.WebClient
         ' Header lines go through Add, so each also gets a time stamp.
         Me.Add("************************************************")
         Me.Add("*** Today:" & Now.ToShortDateString)

@@ -23,7 +23,7 @@ Module mySite
 
 
                     Case "id_category"
-                        tmp = tmp.ToString & tmpTabQuery(0).ToString & "=" & tmpTabQuery(1).ToString & "&"
+                        tmp &= tmpTabQuery(0) & "=" & tmpTabQuery(1) & "&"
 
                 End Select
             Next

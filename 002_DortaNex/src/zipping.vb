@@ -62,7 +62,6 @@ Public Class zipping
         Return True
     End Function
     Public Function Unzip(ByVal zipFilename As String, ByVal ExtractDir As String) As Boolean
-        Dim boucle As Integer = 1
         Dim complet As Boolean = True
         Dim UnZipFile As New ZipInputStream(New FileStream(zipFilename, FileMode.Open, FileAccess.Read))
         Dim ZipEntry As ZipEntry
