@@ -41,8 +41,8 @@ Module Module1
                     If Not UCase(s) = "OK" And Not UCase(s).Trim() = "" Then
                         s1 = s.Split(";")
                         chemin = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) + IO.Path.DirectorySeparatorChar + s1(1)
-                        chemin = chemin.Replace("file:\", "").Trim()
-                        Dim dossier As String = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location).Replace("file:\", "").Trim()
+                        chemin = chemin.Trim()
+                        Dim dossier As String = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location).Trim()
                         If Not IsInsideFolder(chemin, dossier) Then
                             Throw New IO.IOException("Invalid file name " + s1(1))
                         End If
