@@ -74,7 +74,7 @@ Public Class LauncherCODWAW
         Try
             Using sr As StreamReader = New StreamReader(txtFileMap.Text)
                 Dim line As String
-                Dim c As Char = Chr(34)
+                Dim c As Char = ControlChars.Quote
                 Dim Mapscript As String
                 ' Read and display the lines from the file until the end 
                 ' of the file is reached. 

@@ -1,4 +1,4 @@
-Imports System.net
+Imports System.Net
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Xml
