@@ -110,10 +110,10 @@ Public Class zipping
                 End Try
             Loop
         Finally
-            If UnZipFile Is Nothing = False Then
+            If UnZipFile IsNot Nothing Then
                 UnZipFile.Close()
             End If
-            If UnZipFileStream Is Nothing = False Then
+            If UnZipFileStream IsNot Nothing Then
                 UnZipFileStream.Close()
             End If
         End Try
